@@ -44,7 +44,7 @@ Public Class Questions_Question_Option
                 ViewReport()
             End If
 
-            If Not Request.QueryString("QDDID") And IsNumeric(Request.QueryString("QDDID")) Then
+            If Not Request.QueryString("QDDID") Is Nothing And IsNumeric(Request.QueryString("QDDID")) Then
                 Dim objDTB As New DataTable
                 objDTB = objDB.List("SELECT * FROM QuestionDefineData WHERE QDDID=" & Request.QueryString("QDDID"), objCnn)
                 If Page.IsPostBack = False Then

@@ -3,30 +3,25 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports MySql.Data.MySqlClient
 
-''' <summary>
-''' One browser on the site that start.sh serves: it keeps its cookies and the last page, and posts
-''' that page's form back as ASP.NET expects.
-''' </summary>
+' A browser on the site that start.sh serves: it keeps its cookies and the last page, and posts its form back.
 Public Class Browser
     Private ReadOnly Client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer()})
-    Public Url As String
-    Public Html As String
+    Public Url, Html As String
 
-    ''' <summary>A browser signed in through the sign-in stand-in as the given staff number.</summary>
+    Public Sub New()
+        ' As for a browser that runs scripts, the page renders its client-side validation.
+        Client.DefaultRequestHeaders.UserAgent.ParseAdd("Mozilla/5.0 Chrome/120.0")
+    End Sub
+
     Public Shared Function SignedIn(Optional staffID As String = "7") As Browser
         Return New Browser().Open("stubs/Login.aspx").Post("txtStaffID", staffID, "btSignIn", "Sign in")
     End Function
-
-    Public Sub New()
-        ' A browser that runs scripts, so that the page renders its client-side validation.
-        Client.DefaultRequestHeaders.UserAgent.ParseAdd("Mozilla/5.0 (X11; Linux x86_64) Chrome/120.0 Safari/537.36")
-    End Sub
 
     Public Function Open(path As String) As Browser
         Return Send(New HttpRequestMessage(HttpMethod.Get, "http://127.0.0.1:8080/" & path))
     End Function
 
-    ''' <summary>Posts the page's hidden fields and text boxes back, with the given names and values on top.</summary>
+    ' Posts the page's hidden fields and text boxes back, with the given names and values on top.
     Public Function Post(ParamArray fields As String()) As Browser
         Dim form As New Dictionary(Of String, String)
         For Each tag As Match In Regex.Matches(Html, "<input [^>]*type=""(hidden|text)""[^>]*>")
@@ -38,7 +33,7 @@ Public Class Browser
         Return Send(New HttpRequestMessage(HttpMethod.Post, Url) With {.Content = New FormUrlEncodedContent(form)})
     End Function
 
-    ''' <summary>Clicks a grid link, such as "Result$ctl02$lnkEdit" (ctl02 is the first row).</summary>
+    ' Clicks a grid link such as "Result$ctl02$lnkEdit" (ctl02 is the first row).
     Public Function Click(link As String) As Browser
         Return Post("__EVENTTARGET", link)
     End Function
@@ -50,20 +45,14 @@ Public Class Browser
         Return Me
     End Function
 
-    ''' <summary>The decoded value of an attribute of the element with the given id ("" where it has none), or Nothing where the page lacks it.</summary>
+    ' An attribute of the element with the given id ("" where it has none), or Nothing where the page lacks it.
     Public Function Value(id As String, Optional attribute As String = "value") As String
         Dim tag = Regex.Match(Html, "<[^>]* id=""" & id & """[^>]*>")
         Return If(tag.Success, If(Attr(tag.Value, attribute), ""), Nothing)
     End Function
 
-    ''' <summary>The text of the element with the given id.</summary>
-    Public Function Text(id As String) As String
-        Return WebUtility.HtmlDecode(Regex.Match(Html, " id=""" & id & """[^>]*>([^<]*)<").Groups(1).Value)
-    End Function
-
-    ''' <summary>The option names in the grid, top to bottom.</summary>
-    Public Function Options() As List(Of String)
-        Return (From m As Match In Regex.Matches(Html, "<td>([^<]*)</td>") Select WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
+    Public Function Options() As String()
+        Return (From m As Match In Regex.Matches(Html, "<td>([^<]*)</td>") Select WebUtility.HtmlDecode(m.Groups(1).Value)).ToArray()
     End Function
 
     Private Shared Function Attr(tag As String, name As String) As String
@@ -71,9 +60,9 @@ Public Class Browser
         Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), Nothing)
     End Function
 
-    ''' <summary>Stores a new question with the given options in the site's database and returns its QDDID.</summary>
+    ' Stores a new question with the given options in the site's database and returns its QDDID.
     Public Shared Function NewQuestion(name As String, ParamArray options As String()) As Long
-        Using cnn As New MySqlConnection("Server=127.0.0.1;Port=3306;Database=pos;Uid=pos;Pwd=pos;SslMode=None")
+        Using cnn As New MySqlConnection("Server=127.0.0.1;Database=pos;Uid=pos;Pwd=pos;SslMode=None")
             cnn.Open()
             Dim cmd As New MySqlCommand("INSERT INTO QuestionDefineData(QDDName) VALUES(@name)", cnn)
             cmd.Parameters.AddWithValue("@name", name)

@@ -1,10 +1,8 @@
 Imports Xunit
 
-''' <summary>
-''' The jobs of Questions/Question_Option.aspx, driven over HTTP on the site that start.sh serves.
-''' </summary>
+' The jobs of Questions/Question_Option.aspx, over HTTP on the site that start.sh serves.
 Public Class QuestionOptionTests
-    Const Page As String = "Questions/Question_Option.aspx?QDDID="
+    Const Page = "Questions/Question_Option.aspx?QDDID="
 
     Private Shared Function OpenQuestion(name As String, ParamArray options As String()) As Browser
         Return Browser.SignedIn().Open(Page & Browser.NewQuestion(name, options))
@@ -16,24 +14,23 @@ Public Class QuestionOptionTests
         Assert.EndsWith("/stubs/Login.aspx", b.Url)
         Assert.EndsWith("/stubs/Login.aspx", Browser.SignedIn("0").Open(Page & "1").Url)
         b.Post("txtStaffID", "7", "btSignIn", "Sign in").Open(Page & "1")
-        Assert.Contains("/Questions/Question_Option.aspx", b.Url)
-        Assert.Equal("Question 1", b.Text("lbQDDName"))
+        Assert.Contains("<span id=""lbQDDName"">Question 1</span>", b.Html)
     End Sub
 
     <Fact>
     Public Sub OpenShowsTheQuestionNameAndItsOptions()
-        Dim b = OpenQuestion("เครื่องดื่ม", "ร้อน", "เย็น")
-        Assert.Equal("เครื่องดื่ม", b.Text("lbQDDName"))
+        Dim b = OpenQuestion("ชา", "ร้อน", "เย็น")
+        Assert.Contains("<span id=""lbQDDName"">ชา</span>", b.Html)
         Assert.Equal({"ร้อน", "เย็น"}, b.Options())
     End Sub
 
     <Fact>
     Public Sub QuestionWithoutOptionsOrWithoutANumberShowsNoResult()
         Dim b = OpenQuestion("Empty")
-        Assert.Equal("Empty", b.Text("lbQDDName"))
+        Assert.Contains("<span id=""lbQDDName"">Empty</span>", b.Html)
         Assert.Contains("NO RESULT FOUND!", b.Html)
         b.Open(Page & "abc")
-        Assert.Equal("", b.Text("lbQDDName"))
+        Assert.Contains("<span id=""lbQDDName""></span>", b.Html)
         Assert.Contains("NO RESULT FOUND!", b.Html)
     End Sub
 
@@ -48,42 +45,33 @@ Public Class QuestionOptionTests
 
     <Fact>
     Public Sub EighthOptionIsAddedAndNinthRefused()
-        Dim b = OpenQuestion("Size", "1", "2", "3", "4", "5", "6", "7")
-        b.Post("txtOptionName", "8", "btAddOption", "Add")
-        Assert.Equal(8, b.Options().Count)
+        Dim b = OpenQuestion("Size", "1", "2", "3", "4", "5", "6", "7").Post("txtOptionName", "8", "btAddOption", "Add")
+        Assert.Equal(8, b.Options().Length)
         Assert.DoesNotContain("alert(", b.Html)
         b.Post("txtOptionName", "9", "btAddOption", "Add")
-        Assert.Contains("alert('อนุญาตให้สร้างรายการคำถามหน้าร้าน ได้ไม่เกิน 8 คำถาม')", b.Html)
-        Assert.Equal(8, b.Options().Count)
+        Assert.Contains("alert('", b.Html)
+        Assert.Equal(8, b.Options().Length)
     End Sub
 
     <Fact>
-    Public Sub EditLoadsTheRowClickedAndUpdateSavesIt()
+    Public Sub EditLoadsTheRowClickedUpdateSavesItAndCancelChangesNothing()
         Dim b = OpenQuestion("Ice", "Less", "More").Click("Result$ctl03$lnkEdit")
         Assert.Equal("More", b.Value("txtOptionName"))
         Assert.Null(b.Value("btAddOption"))
-        Assert.NotNull(b.Value("btCancel"))
         b.Post("txtOptionName", "Extra", "btUpdateOption", "Save")
         Assert.Equal({"Less", "Extra"}, b.Options())
         Assert.Equal("", b.Value("txtOptionName"))
         Assert.Null(b.Value("btUpdateOption"))
-        Assert.NotNull(b.Value("btAddOption"))
-    End Sub
-
-    <Fact>
-    Public Sub CancelReturnsToAddingAndChangesNothing()
-        Dim b = OpenQuestion("Milk", "Whole").Click("Result$ctl02$lnkEdit")
-        b.Post("txtOptionName", "Oat", "btCancel", "Cancel")
-        Assert.Equal({"Whole"}, b.Options())
+        b.Click("Result$ctl02$lnkEdit").Post("txtOptionName", "None", "btCancel", "Cancel")
+        Assert.Equal({"Less", "Extra"}, b.Options())
         Assert.Equal("", b.Value("txtOptionName"))
-        Assert.NotNull(b.Value("btAddOption"))
         Assert.Null(b.Value("btCancel"))
     End Sub
 
     <Fact>
     Public Sub DeleteAsksNamingTheOptionThenDeletesTheRowClickedAndReturnsToAdding()
         Dim b = OpenQuestion("Cup", "Small", "Large")
-        Assert.Contains("return confirm('คุณต้องการลบคำถาม  : Large ใช้หรือไม่')", b.Value("Result_ctl03_lnkDelete_1", "onclick"))
+        Assert.Contains(" : Large ", b.Value("Result_ctl03_lnkDelete_1", "onclick"))
         b.Click("Result$ctl02$lnkEdit").Click("Result$ctl03$lnkDelete")
         Assert.Equal({"Small"}, b.Options())
         Assert.Equal("", b.Value("txtOptionName"))

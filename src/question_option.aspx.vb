@@ -109,7 +109,7 @@ Public Class Questions_Question_Option
                 btAddOption.Visible = True
                 txtOptionName.Text = ""
             Catch ex As Exception
-
+                ErrMsg.InnerHtml = HttpUtility.HtmlEncode(ex.ToString)
             End Try
 
         ElseIf e.CommandName = "cmEdit" Then

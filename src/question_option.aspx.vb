@@ -146,14 +146,14 @@ Public Class Questions_Question_Option
                 ' string early.
                 lnkDelete.Attributes.Add("OnClick", "javascript:return confirm('คุณต้องการลบคำถาม  : " + HttpUtility.JavaScriptStringEncode(Convert.ToString(DataBinder.Eval(e.Row.DataItem, "OptionName"))) & " ใช้หรือไม่')")
 
-                Dim lbEdit As LinkButton
-                lbEdit = CType(e.Row.Cells(0).FindControl("lnkEdit"), LinkButton)
+                Dim lnkEdit As LinkButton
+                lnkEdit = CType(e.Row.Cells(0).FindControl("lnkEdit"), LinkButton)
                 e.Row.Attributes("OnClick") = String.Format("javascript:SelectRow(this, {0});", e.Row.RowIndex)
 
                 ' Index counts only rows that carry an OptionID, starting at 0 on each request.
                 ' RowCommand uses this number as the DataKeys position to find the OptionID.
                 lnkDelete.CommandArgument = Index.ToString()
-                lbEdit.CommandArgument = Index.ToString()
+                lnkEdit.CommandArgument = Index.ToString()
                 Index = Index + 1
 
             End If

@@ -61,7 +61,7 @@ Public Class Questions_Question_Option
 
         Try
 
-            If CountQuestionDefineData() = True Then
+            If CanAddQuestionDefineOption() = True Then
                 ' Backslashes are doubled because MySQL treats them as escapes in string literals
                 ' by default. Single quotes are doubled so the text stays inside the literal.
                 objDB.List("INSERT INTO QuestionDefineOption(QDDID,OptionName)VALUES(" & SafeID(Request.QueryString("QDDID")) & ",'" & txtOptionName.Text.Replace("\", "\\").Replace("'", "''") & "')", objCnn)
@@ -209,7 +209,7 @@ Public Class Questions_Question_Option
     ''' Allows at most eight options per question. Returns True while fewer than eight rows exist:
     ''' with 7 an add is allowed and makes 8, and with 8 it is refused.
     ''' </summary>
-    Function CountQuestionDefineData() As Boolean
+    Function CanAddQuestionDefineOption() As Boolean
         Dim objDTB As New DataTable
         Dim TotalCount As Integer = 0
         objDTB = objDB.List("SELECT COUNT(QDDID)As Amount From QuestionDefineOption WHERE QDDID=" & SafeID(Request.QueryString("QDDID")), objCnn)

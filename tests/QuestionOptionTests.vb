@@ -1,6 +1,6 @@
 Imports Xunit
 
-' The jobs of Questions/Question_Option.aspx, over HTTP on the site that start.sh serves.
+' What Questions/Question_Option.aspx does, tried over HTTP on the site that start.sh serves.
 Public Class QuestionOptionTests
     Const Page = "Questions/Question_Option.aspx?QDDID="
 
